@@ -1,0 +1,20 @@
+Imports System.Reflection
+Imports Xunit
+Imports space_invaders2
+
+Public Class SoundTests
+	Function Held(name As String)
+		Return GetType(SpaceInvadersSounds).GetField(name, BindingFlags.NonPublic Or BindingFlags.Static).GetValue(Nothing)
+	End Function
+
+	<Fact>
+	Public Sub DropsLowerPriority()
+		Explosion()
+		TirLaser()
+		Assert.Equal(2, Held("currentPriority"))
+		arrivee_tanker()
+		Assert.Equal(3, Held("currentPriority"))
+		Task.Delay(1000).Wait()
+		Assert.Equal(1, Held("currentPriority"))
+	End Sub
+End Class
