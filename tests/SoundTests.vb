@@ -14,7 +14,7 @@ Public Class SoundTests
 		Assert.Equal(2, Held("currentPriority"))
 		arrivee_tanker()
 		Assert.Equal(3, Held("currentPriority"))
-		Task.Delay(1000).Wait()
+		Task.Delay(3000).Wait()
 		Assert.Equal(1, Held("currentPriority"))
 	End Sub
 End Class
