@@ -45,6 +45,8 @@ Module SpaceInvadersSounds
 	Private AlienIndex As Integer = 0
 
 	Public Sub AlienMarche()
+		Console.Beep(AlienNotes(AlienIndex), 100)
+		AlienIndex = (AlienIndex + 1) Mod AlienNotes.Length
 	End Sub
 
 	Public Sub arrivee_tanker()

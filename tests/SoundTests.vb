@@ -17,4 +17,13 @@ Public Class SoundTests
 		Task.Delay(3000).Wait()
 		Assert.Equal(1, Held("currentPriority"))
 	End Sub
+
+	<Fact>
+	Public Sub MarchesToTheNextNote()
+		For i = 1 To 4
+			Dim before = Held("AlienIndex")
+			AlienMarche()
+			Assert.Equal((before + 1) Mod 4, Held("AlienIndex"))
+		Next
+	End Sub
 End Class
