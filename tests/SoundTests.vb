@@ -3,7 +3,7 @@ Imports Xunit
 Imports space_invaders2
 
 Public Class SoundTests
-	Function Held(name As String) As Integer
+	Function Held(name As String)
 		Return GetType(SpaceInvadersSounds).GetField(name, BindingFlags.NonPublic Or BindingFlags.Static).GetValue(Nothing)
 	End Function
 
