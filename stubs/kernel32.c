@@ -15,7 +15,7 @@ static int named(const char *line, const char *name, char c)
 /* In section s of file f, t replaces key k's line (all lines where k is NULL) or is added. */
 static long rewrite(const char *f, const char *s, const char *k, const char *t)
 {
-	FILE *in = fopen(f, "r"), *out;
+	FILE *in = fopen(f, "r"), *out, *w;
 	char line[4096], *buf = NULL;
 	size_t len = 0;
 	int here = 0, done = 0;
@@ -38,13 +38,13 @@ static long rewrite(const char *f, const char *s, const char *k, const char *t)
 	fclose(out);
 	if (in)
 		fclose(in);
-	in = fopen(f, "w");
-	if (in) {
-		fwrite(buf, 1, len, in);
-		fclose(in);
+	w = fopen(f, "w");
+	if (w) {
+		fwrite(buf, 1, len, w);
+		fclose(w);
 	}
 	free(buf);
-	return in != NULL;
+	return w != NULL;
 }
 
 int GetPrivateProfileStringA(const char *s, const char *k, const char *d, char *r, short n, const char *f)
