@@ -9,6 +9,7 @@ Module SpaceInvadersSounds
 	Public passage_tanker As Boolean
 	Public best_score As Single
 	Private currentPriority As Integer
+	Private plays As Integer
 
 	Public Sub TirLaser()
 		' The path comes from the current working directory, not the program folder.
@@ -67,10 +68,12 @@ Module SpaceInvadersSounds
 		My.Computer.Audio.Stop()
 		My.Computer.Audio.Play(path)
 		currentPriority = priority
+		plays += 1
+		Dim mine = plays
 		'wait for about 450 ms
 		Await Task.Delay(450)
 		'release the lock
-		currentPriority = 1
+		If mine = plays Then currentPriority = 1
 
 	End Sub
 End Module

@@ -5,7 +5,7 @@
 #include <string.h>
 #include <strings.h>
 
-/* Whether line starts with name, in any case, and then with c. */
+/* Whether line starts with name, in any case, then c. */
 static int named(const char *line, const char *name, char c)
 {
 	size_t n = strlen(name);
